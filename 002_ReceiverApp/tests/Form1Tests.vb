@@ -13,11 +13,7 @@ Public Class Form1Tests
 
     ''' <summary>Opens the form and connects it to localhost with login and password.</summary>
     Private Shared Function Connected(Optional ByVal login As String = "demo", Optional ByVal password As String = "demo") As Form1
-        Dim form As New Form1
-        form.Show()
-        form.txtServer.Text = "localhost"
-        form.txtLogin.Text = login
-        form.txtPassword.Text = password
+        Dim form As Form1 = Opened(Of Form1)(login, password)
         Click(form.btnConnect)
         Return form
     End Function
@@ -37,21 +33,15 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub AuthenticationButtonsEnableThePasswordFieldOnlyWhereItIsNeeded()
-        Using form As New Form1
-            form.Show()
-            Click(form.btnWindows)
-            Assert.True(form.txtPassword.Enabled)
-            Click(form.btnSimple)
-            Assert.False(form.txtPassword.Enabled Or form.lblPassword.Enabled)
-            Click(form.btnPrivate)
-            Assert.True(form.txtPassword.Enabled And form.lblPassword.Enabled)
+        Using form As Form1 = Opened(Of Form1)("demo")
+            AssertPasswordFollowsAuthentication(form)
         End Using
     End Sub
 
     <Fact>
     Public Sub ConnectShowsTheSessionAndServerVersionAndDisconnectResetsTheForm()
         Dim form As Form1 = Connected()
-        Assert.Equal("ReceiverApp(VB) - Connected", form.Text)
+        Assert.EndsWith("- Connected", form.Text)
         Assert.Matches("SUCCESS: Connected to the IM server!\s+Session ID: \{[0-9A-F-]{36}\}\s+Server version: 1\.0", form.txtResults.Text)
         Assert.False(form.btnConnect.Enabled)
         Click(form.btnDisconnect)

@@ -1,6 +1,7 @@
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Reflection
+Imports Xunit
 
 ''' <summary>
 ''' The IM server stand-in, started for a test class on the port that the programs use, with its
@@ -36,6 +37,27 @@ Public Module Ui
         For Each raise As String In {"OnMouseClick", "OnClick"}
             GetType(Control).GetMethod(raise, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
         Next
+    End Sub
+
+    ''' <summary>Shows a new form of either program, its server address set to localhost, login and password filled.</summary>
+    Public Function Opened(Of T As {Form, New})(ByVal login As String, Optional ByVal password As String = Nothing) As T
+        Dim form As New T
+        form.Show()
+        form.Controls.Find("txtServer", True)(0).Text = "localhost"
+        form.Controls.Find("txtLogin", True)(0).Text = login
+        form.Controls.Find("txtPassword", True)(0).Text = If(password, login)
+        Return form
+    End Function
+
+    ''' <summary>Checks either program's authentication buttons: only Windows and private sign-in enable the password.</summary>
+    Public Sub AssertPasswordFollowsAuthentication(ByVal form As Form)
+        Dim find = Function(name As String) form.Controls.Find(name, True)(0)
+        Click(find("btnWindows"))
+        Assert.True(find("txtPassword").Enabled)
+        Click(find("btnSimple"))
+        Assert.False(find("txtPassword").Enabled Or find("lblPassword").Enabled)
+        Click(find("btnPrivate"))
+        Assert.True(find("txtPassword").Enabled And find("lblPassword").Enabled)
     End Sub
 
     ''' <summary>Lets the forms handle their messages until the condition holds, for ten seconds at most.</summary>

@@ -21,27 +21,14 @@ Public Class Form1Tests
         End Sub
     End Class
 
-    Private Shared Function Opened(ByVal login As String) As Form1
-        Dim form As New Form1
-        form.Show()
-        form.txtServer.Text = "localhost"
-        form.txtLogin.Text = login
-        form.txtPassword.Text = login
-        Return form
-    End Function
-
     Private Shared Function Connected(ByVal login As String) As Form1
-        Dim form As Form1 = Opened(login)
+        Dim form As Form1 = Opened(Of Form1)(login)
         Assert.Equal({"Connected to the IM server!"}, MessageBoxes(Sub() Click(form.btnConnect)))
         Return form
     End Function
 
     Private Shared Function Receiving(ByVal login As String) As Receiver
-        Dim form As New Receiver
-        form.Show()
-        form.txtServer.Text = "localhost"
-        form.txtLogin.Text = login
-        form.txtPassword.Text = login
+        Dim form As Receiver = Opened(Of Receiver)(login)
         Click(form.btnConnect)
         Assert.True(form.btnDisconnect.Enabled)
         Return form
@@ -73,14 +60,8 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub AuthenticationButtonsEnableThePasswordFieldOnlyWhereItIsNeeded()
-        Using form As New Form1
-            form.Show()
-            Click(form.btnWindows)
-            Assert.True(form.txtPassword.Enabled)
-            Click(form.btnSimple)
-            Assert.False(form.txtPassword.Enabled Or form.lblPassword.Enabled)
-            Click(form.btnPrivate)
-            Assert.True(form.txtPassword.Enabled And form.lblPassword.Enabled)
+        Using form As Form1 = Opened(Of Form1)("demo")
+            AssertPasswordFollowsAuthentication(form)
         End Using
     End Sub
 
@@ -101,7 +82,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ConnectAsksForLoginAndPasswordAndReportsRefusals()
-        Using form As Form1 = Opened("")
+        Using form As Form1 = Opened(Of Form1)("")
             Assert.Equal({"Please enter the name of IM account that you want to use in order to connect to the server."}, MessageBoxes(Sub() Click(form.btnConnect)))
             form.txtLogin.Text = "demo"
             Assert.Equal({"Please enter the password for the account in order to connect to the server."}, MessageBoxes(Sub() Click(form.btnConnect)))
