@@ -186,10 +186,16 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ShowsPingAndTyping()
+    Public Sub ShowsAPing()
         Dim form As Form1 = Connected()
         Server.Command("ping")
         Assert.True(Shows(form, "NOTIFICATION: SessionPingPing is received."))
+        Click(form.btnClose)
+    End Sub
+
+    <Fact>
+    Public Sub ShowsWhoIsTyping()
+        Dim form As Form1 = Connected()
         Server.Command("typing alice demo")
         Assert.True(Shows(form, "NOTIFICATION: MessageTypingEvent is received.", "    alice is typing message to us..."))
         Click(form.btnClose)
