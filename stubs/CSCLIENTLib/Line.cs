@@ -1,3 +1,5 @@
+// Part of the stand-ins in stubs/ for the IM client library and the IM server, which cannot be had
+// here: the wire format the two share.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
