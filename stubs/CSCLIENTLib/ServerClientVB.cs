@@ -82,7 +82,6 @@ namespace CSCLIENTLib
         TcpClient connection;
         StreamWriter writer;
         BlockingCollection<string[]> replies;
-        Control window;
         VBOuStruct[] ous;
         VBContactStruct[] contacts;
         VBGroupStruct[] groups;
@@ -98,12 +97,11 @@ namespace CSCLIENTLib
             {
                 throw Fail(CannotConnect, ref result);
             }
-            window = Control.FromHandle(new IntPtr(hwnd));
+            Control window = Control.FromHandle(new IntPtr(hwnd));
             NetworkStream stream = connection.GetStream();
             writer = new StreamWriter(stream, new UTF8Encoding(false)) { AutoFlush = true };
             BlockingCollection<string[]> queue = replies = new BlockingCollection<string[]>();
-            Control target = window;
-            new Thread(() => Read(new StreamReader(stream, Encoding.UTF8), queue, target)) { IsBackground = true }.Start();
+            new Thread(() => Read(new StreamReader(stream, Encoding.UTF8), queue, window)) { IsBackground = true }.Start();
             result = 0;
         }
 
