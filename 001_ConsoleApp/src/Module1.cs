@@ -1,5 +1,6 @@
 using System;
 using CSCLIENTLib;
+using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 
 namespace ConsoleApp
@@ -282,7 +283,7 @@ namespace ConsoleApp
             account = Console.ReadLine();
             // Simple mode (0) never prompts for a password, so "1" is sent in its place.
             password = "1";
-            if (Conversions.ToDouble(ClientAuthenticationType) == 1 | Conversions.ToDouble(ClientAuthenticationType) == 2)
+            if (Conversion.Val(ClientAuthenticationType) == 1 | Conversion.Val(ClientAuthenticationType) == 2)
             {
                 Console.WriteLine();
                 Console.WriteLine("> Enter password for the account:");
@@ -296,8 +297,8 @@ namespace ConsoleApp
                 Client.Initialize(IpAddress, 0, 3, ref InitValue, ref ResultCode);
                 string ExtraParam1 = "1";
                 string ExtraParam2 = "1";
-                // ToByte runs inside the try block, so a mode outside 0..255 ends up in the
-                // connection-failure path.
+                // ToByte runs inside the try block, so a mode outside 0..255, or no number, ends up
+                // in the connection-failure path.
                 Client.OpenSession(Conversions.ToByte(ClientAuthenticationType), account, password, "1", "1", ref ExtraParam1, ref ExtraParam2, "1", ref ResultCode);
                 Console.WriteLine();
                 Console.WriteLine("> Connected to the IM server!");

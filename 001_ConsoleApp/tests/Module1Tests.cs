@@ -102,6 +102,7 @@ namespace ConsoleApp.Tests
             Assert.Contains("Error occured: The password is wrong.", Run("localhost", "2", "demo", "wrong", ""));
             Assert.Contains("Error occured: The account is unknown to the IM server.", Run("localhost", "1", "nobody", "nobody", ""));
             Assert.Contains("Error occured: The authentication mode is unknown.", Run("localhost", "3", "demo", ""));
+            Assert.Contains("Error occured: ", Run("localhost", "x", "demo", ""));
             Assert.Contains("Error occured: Cannot connect to the IM server: the host is unknown or does not answer.", Run("imserver.invalid", "0", "demo", ""));
             string simple = Run("localhost", "0", "demo", "5", "");
             Assert.DoesNotContain("> Enter password for the account:", simple);
