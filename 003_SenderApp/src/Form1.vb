@@ -90,8 +90,8 @@ Public Class Form1
 
         Try
 
-            ' Blocks a second click while connecting. The catch block enables it again so the user
-            ' can retry.
+            ' Blocks a second click while connecting. The catch block enables it again, unless the
+            ' session opened, so the user can retry.
             btnConnect.Enabled = False
 
             ' Handle is this form's window handle. status is the output that the catch block
@@ -125,7 +125,7 @@ Public Class Form1
 
         Catch ex As Exception
 
-            btnConnect.Enabled = True
+            btnConnect.Enabled = Not btnDisconnect.Enabled
 
             Client.GetEventDescription(status, desc)
 
@@ -244,7 +244,7 @@ Public Class Form1
 
             ' Reallocate recipients array in such a way to add new recipient
 
-            ReDim Preserve recipients(count)
+            ReDim Preserve recipients(count - 1)
 
             ' Fill recipient structure
             recipients(count - 1).Type = rcptstype(i)

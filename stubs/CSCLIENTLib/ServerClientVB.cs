@@ -191,8 +191,7 @@ namespace CSCLIENTLib
         public void SendMultipleMessage(ref VBMultipleMessageStruct message, ref Array recipients, ref uint result)
         {
             List<object> request = Fields(message).ToList();
-            foreach (VBRecipientStruct recipient in recipients)
-                if (!string.IsNullOrEmpty(recipient.RecipientName)) request.AddRange(new object[] { recipient.Type, recipient.RecipientName });
+            foreach (VBRecipientStruct recipient in recipients) request.AddRange(new object[] { recipient.Type, recipient.RecipientName });
             Call(ref result, "sendmany", request.ToArray());
         }
 
