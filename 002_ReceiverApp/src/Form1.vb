@@ -104,7 +104,7 @@ Public Class Form1
         Try
 
             ' Disabled before the blocking calls so a second click cannot start another connect.
-            ' The Catch enables it again.
+            ' The Catch enables it again, unless the session opened.
             btnConnect.Enabled = False
 
             ' Handle sends notifications to this form's WndProc. The form must therefore keep its
@@ -126,7 +126,7 @@ Public Class Form1
 
             ' The description is looked up for whatever code the last completed call left in
             ' plErrCode.
-            btnConnect.Enabled = True
+            btnConnect.Enabled = Not btnDisconnect.Enabled
 
             Client.GetEventDescription(plErrCode, pbErrDescr)
             txtResults.AppendText(System.Environment.NewLine + "ERROR: " + pbErrDescr)
