@@ -41,7 +41,7 @@ Partial Class Form1
         Me.chkUrgent = New System.Windows.Forms.CheckBox()
         Me.txtMessage = New System.Windows.Forms.TextBox()
         Me.lblMessage = New System.Windows.Forms.Label()
-        Me.grpRecipient1grpRecipient1 = New System.Windows.Forms.GroupBox()
+        Me.grpRecipient1 = New System.Windows.Forms.GroupBox()
         Me.btnUser1 = New System.Windows.Forms.RadioButton()
         Me.btnGroup1 = New System.Windows.Forms.RadioButton()
         Me.txtRecipient1 = New System.Windows.Forms.TextBox()
@@ -55,7 +55,7 @@ Partial Class Form1
         Me.txtRecipient3 = New System.Windows.Forms.TextBox()
         Me.groupConnect.SuspendLayout()
         Me.groupSend.SuspendLayout()
-        Me.grpRecipient1grpRecipient1.SuspendLayout()
+        Me.grpRecipient1.SuspendLayout()
         Me.grpRecipient2.SuspendLayout()
         Me.grpRecipient3.SuspendLayout()
         Me.SuspendLayout()
@@ -213,7 +213,7 @@ Partial Class Form1
         Me.groupSend.Controls.Add(Me.chkUrgent)
         Me.groupSend.Controls.Add(Me.txtMessage)
         Me.groupSend.Controls.Add(Me.lblMessage)
-        Me.groupSend.Controls.Add(Me.grpRecipient1grpRecipient1)
+        Me.groupSend.Controls.Add(Me.grpRecipient1)
         Me.groupSend.Controls.Add(Me.grpRecipient2)
         Me.groupSend.Controls.Add(Me.grpRecipient3)
         Me.groupSend.Location = New System.Drawing.Point(12, 195)
@@ -263,17 +263,17 @@ Partial Class Form1
         Me.lblMessage.TabIndex = 19
         Me.lblMessage.Text = "Message text:"
         '
-        'grpRecipient1grpRecipient1
+        'grpRecipient1
         '
-        Me.grpRecipient1grpRecipient1.Controls.Add(Me.btnUser1)
-        Me.grpRecipient1grpRecipient1.Controls.Add(Me.btnGroup1)
-        Me.grpRecipient1grpRecipient1.Controls.Add(Me.txtRecipient1)
-        Me.grpRecipient1grpRecipient1.Location = New System.Drawing.Point(10, 23)
-        Me.grpRecipient1grpRecipient1.Name = "grpRecipient1grpRecipient1"
-        Me.grpRecipient1grpRecipient1.Size = New System.Drawing.Size(139, 96)
-        Me.grpRecipient1grpRecipient1.TabIndex = 11
-        Me.grpRecipient1grpRecipient1.TabStop = False
-        Me.grpRecipient1grpRecipient1.Text = "1st recipient:"
+        Me.grpRecipient1.Controls.Add(Me.btnUser1)
+        Me.grpRecipient1.Controls.Add(Me.btnGroup1)
+        Me.grpRecipient1.Controls.Add(Me.txtRecipient1)
+        Me.grpRecipient1.Location = New System.Drawing.Point(10, 23)
+        Me.grpRecipient1.Name = "grpRecipient1"
+        Me.grpRecipient1.Size = New System.Drawing.Size(139, 96)
+        Me.grpRecipient1.TabIndex = 11
+        Me.grpRecipient1.TabStop = False
+        Me.grpRecipient1.Text = "1st recipient:"
         '
         'btnUser1
         '
@@ -409,8 +409,8 @@ Partial Class Form1
         Me.groupConnect.PerformLayout()
         Me.groupSend.ResumeLayout(False)
         Me.groupSend.PerformLayout()
-        Me.grpRecipient1grpRecipient1.ResumeLayout(False)
-        Me.grpRecipient1grpRecipient1.PerformLayout()
+        Me.grpRecipient1.ResumeLayout(False)
+        Me.grpRecipient1.PerformLayout()
         Me.grpRecipient2.ResumeLayout(False)
         Me.grpRecipient2.PerformLayout()
         Me.grpRecipient3.ResumeLayout(False)
@@ -446,7 +446,7 @@ Partial Class Form1
     Friend WithEvents lblMessage As System.Windows.Forms.Label
     Friend WithEvents btnSend As System.Windows.Forms.Button
     Friend WithEvents chkUrgent As System.Windows.Forms.CheckBox
-    Friend WithEvents grpRecipient1grpRecipient1 As System.Windows.Forms.GroupBox
+    Friend WithEvents grpRecipient1 As System.Windows.Forms.GroupBox
     Friend WithEvents grpRecipient2 As System.Windows.Forms.GroupBox
     Friend WithEvents grpRecipient3 As System.Windows.Forms.GroupBox
 
