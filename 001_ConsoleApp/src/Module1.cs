@@ -293,8 +293,8 @@ namespace ConsoleApp
             {
                 // Passed by reference, so Initialize may change it. Its value is not read
                 // afterwards.
-                uint InitValue = 1;
-                Client.Initialize(IpAddress, 0, 3, ref InitValue, ref ResultCode);
+                uint WindowHandle = 1;
+                Client.Initialize(IpAddress, 0, 3, ref WindowHandle, ref ResultCode);
                 string ExtraParam1 = "1";
                 string ExtraParam2 = "1";
                 // ToByte runs inside the try block, so a mode outside 0..255, or no number, ends up
