@@ -16,7 +16,7 @@ Public Class Form1Tests
         Public Received As VBMessageStruct
 
         Protected Overrides Sub WndProc(ByRef m As Message)
-            If m.Msg = &H465 AndAlso m.WParam.ToInt32() = 250 Then Received = DirectCast(Marshal.PtrToStructure(m.LParam, GetType(VBMessageStruct)), VBMessageStruct)
+            If m.Msg = ServerClientVB.WM_PJIM AndAlso m.WParam.ToInt32() = 250 Then Received = DirectCast(Marshal.PtrToStructure(m.LParam, GetType(VBMessageStruct)), VBMessageStruct)
             MyBase.WndProc(m)
         End Sub
     End Class
